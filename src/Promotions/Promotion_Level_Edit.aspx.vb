@@ -303,7 +303,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
                 ClsPromotions.ClsPromotion.InsertPromotionLevel(objCnn, objDB, trans, Request.QueryString("PriceGroupID"), txtPromotionPriceName.Text, txtStart.Text, txtEnd.Text, Percent, Amount, Bonus, AmountType, _
                                                                 RdoApplied.SelectedValue, RdoActivated.SelectedValue, VoucherTypeID, Session("StaffID"))
                 trans.Commit()
-                Response.Redirect("../Promotions/Promotion_Level.aspx?PriceGroupID=" & Request.QueryString("PriceGroupID") & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn"))
+                Response.Redirect("../Promotions/Promotion_Level.aspx?PriceGroupID=" & Request.QueryString("PriceGroupID") & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn"), False)
             Catch ex As Exception
                 ErrMsg.InnerHtml = ex.ToString()
                 trans.Rollback()
@@ -398,7 +398,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
                 ClsPromotions.ClsPromotion.UpdatePromotionLevel(objCnn, objDB, trans, Request.QueryString("SubPriceGroupID"), Request.QueryString("PromotionLevelID"), txtPromotionPriceName.Text, txtStart.Text, txtEnd.Text, Percent, Amount, Bonus, AmountType, _
                                                                 RdoApplied.SelectedValue, RdoActivated.SelectedValue, VoucherTypeID, Session("StaffID"))
                 trans.Commit()
-                Response.Redirect("../Promotions/Promotion_Level.aspx?PriceGroupID=" & Request.QueryString("PriceGroupID") & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn"))
+                Response.Redirect("../Promotions/Promotion_Level.aspx?PriceGroupID=" & Request.QueryString("PriceGroupID") & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn"), False)
             Catch ex As Exception
                 ErrMsg.InnerHtml = ex.ToString()
                 trans.Rollback()

@@ -1,0 +1,4 @@
+Namespace POSMySQL.GlobalFunctions
+    Public Class FormatText
+    End Class
+End Namespace

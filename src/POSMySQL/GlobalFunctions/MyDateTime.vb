@@ -1,0 +1,4 @@
+Namespace POSMySQL.GlobalFunctions
+    Public Class MyDateTime
+    End Class
+End Namespace

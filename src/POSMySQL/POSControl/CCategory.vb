@@ -1,0 +1,4 @@
+Namespace POSMySQL.POSControl
+    Public Class CCategory
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace POSMySQL.POSControl
+    Public Class DefaultText
+    End Class
+End Namespace

@@ -1,0 +1,5 @@
+Namespace pRoMiSeLanguage
+    Public Class Language_Data
+        Public Property Lang As String
+    End Class
+End Namespace
