@@ -136,7 +136,7 @@ Public Class PromotionLevelTests
         Assert.Equal({"Promotion_Level_Edit.aspx?PriceGroupID=1&NPromotionBaseOn=1&SubPriceGroupID=2&PromotionLevelID=1&ToLangID=1",
                       "Promotion_Level_Edit.aspx?PriceGroupID=1&NPromotionBaseOn=1&SubPriceGroupID=2&PromotionLevelID=1&ToLangID=2"}, Links)
         Browser.Open("Promotions/" & Links(1))
-        Assert.Contains("<meta charset=""utf-8"" />", Browser.Html)
+        Assert.Contains("<meta charset=""utf-8""", Browser.Html)
         Assert.Equal({"ระดับโปรโมชั่น", "ชื่อระดับ", "เริ่ม", "สิ้นสุด", "ใช้เฉพาะในระดับนี้", "เปิดใช้งาน", "ส่วนลด", "คูปองในใบเสร็จถัดไป", "%", "บาท", "ชิ้น",
                       "สินค้าแถม", "คูปองเท่านั้น", "ให้คูปอง", "ใช่", "ไม่ใช่", "ใช่", "ไม่ใช่", "ยกเลิก"}, Texts(Browser))
         Assert.Equal({"บาท", "แก้ไข"}, {Browser.Span("lbStart"), Browser.Value("btUpdatePromo")})
