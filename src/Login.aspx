@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="Login" %>
 <!DOCTYPE html>
 <html>
-<head runat="server"><meta charset="utf-8" /><title>Sign in</title></head>
+<head><meta charset="utf-8" /><title>Sign in</title></head>
 <body>
 <form id="LoginForm" runat="server">
 <p>Staff code <asp:TextBox ID="txtStaffCode" runat="server" /></p>

@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="Promotions_Promotion_Level" %>
 <!DOCTYPE html>
 <html>
-<head runat="server"><meta charset="utf-8" /><title>Promotion levels</title></head>
+<head><meta charset="utf-8" /><title>Promotion levels</title></head>
 <body>
 <form id="LevelForm" runat="server">
 <asp:GridView ID="Levels" runat="server" AutoGenerateColumns="false">

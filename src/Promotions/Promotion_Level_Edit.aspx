@@ -1,7 +1,7 @@
 <%@ Page Language="C#" AutoEventWireup="false" EnableEventValidation="false" Inherits="Promotions_Promotion_Level_Edit" %>
 <!DOCTYPE html>
 <html>
-<head runat="server"><meta charset="utf-8" /><title>Promotion level</title></head>
+<head><meta charset="utf-8" /><title>Promotion level</title></head>
 <body>
 <form id="Promotionsub" runat="server">
 <h2><asp:Label ID="lb99" runat="server" /></h2>
