@@ -21,8 +21,12 @@ Public Class PromotionLevelTests
 
     ''' <summary>The text of each of TextIDs: a span's, a radio item's or check box's label, or a button's.</summary>
     Private Shared Function Texts(ByVal Browser As Site) As String()
-        Return TextIDs.Select(Function(ID) If(Browser.Span(ID), If(Browser.Input(ID).Contains("radio") Or Browser.Input(ID).Contains("checkbox"),
-                                                                              Regex.Match(Browser.Html, "<label for=""" & ID & """>(.*?)</label>").Groups(1).Value, Browser.Value(ID)))).ToArray()
+        Return TextIDs.Select(Function(ID) If(Browser.Span(ID), Label(Browser, ID))).ToArray()
+    End Function
+
+    Private Shared Function Label(ByVal Browser As Site, ByVal ID As String) As String
+        Dim Found As Match = Regex.Match(Browser.Html, "<label for=""" & ID & """>(.*?)</label>")
+        Return If(Found.Success, Found.Groups(1).Value, Browser.Value(ID))
     End Function
 
     Private Shared Function EditURL(ByVal Name As String) As String
