@@ -66,6 +66,18 @@ Public Class PromotionLevelTests
     End Sub
 
     <Fact>
+    Public Sub AddForm_GivesItsConnectionBackAfterEachRequest()
+        Dim Browser As Site = Site.SignedIn()
+        Dim Connections As String = "SELECT COUNT(*) FROM information_schema.PROCESSLIST WHERE USER='promotion'"
+        Browser.Open(Site.AddForm)
+        Dim Before As Long = Site.Query(Connections).Rows(0)(0)
+        For i As Integer = 1 To 20
+            Browser.Open(Site.AddForm)
+        Next
+        Assert.InRange(CLng(Site.Query(Connections).Rows(0)(0)), 0L, Before + 1)
+    End Sub
+
+    <Fact>
     Public Sub Add_SavesTheLevelWithTheSignedInStaffAndReturnsToTheList()
         Dim Browser As Site = Site.SignedIn()
         Dim Name As String = Unique()

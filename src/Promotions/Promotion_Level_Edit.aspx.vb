@@ -155,6 +155,11 @@ Partial Public Class Promotions_Promotion_Level_Edit
         End If
     End Sub
 
+    Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
+        ' Returns the connection that Page_Load opened to the pool.
+        objCnn.Close()
+    End Sub
+
     Sub SetLanguage()
         Try
             Dim Hdr As Label
@@ -234,8 +239,9 @@ Partial Public Class Promotions_Promotion_Level_Edit
                     ErrMsg2.InnerHtml = "Must be greater than 0 less than 100."
                     Exit Sub
                 Else
-                    ' The accepted range is greater than 0 and up to 100 inclusive.
-                    If CDbl(txtPercent.Text) <= 0 Or CDbl(txtPercent.Text) > 100 Then
+                    ' The accepted range is greater than 0 once rounded as below, and up to 100
+                    ' inclusive.
+                    If Math.Round(CDbl(txtPercent.Text)) <= 0 Or CDbl(txtPercent.Text) > 100 Then
                         ErrMsg2.InnerHtml = "Must be greater than 0 less than 100."
                         Exit Sub
                     Else
@@ -250,7 +256,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
                     ErrMsg3.InnerHtml = "Must be greater than 0."
                     Exit Sub
                 Else
-                    If CDbl(txtAmount.Text) <= 0 Then
+                    If Math.Round(CDbl(txtAmount.Text)) <= 0 Then
                         ErrMsg3.InnerHtml = "Must be greater than 0."
                         Exit Sub
                     Else
@@ -263,7 +269,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
                     ErrMsg4.InnerHtml = "Must be greater than 0."
                     Exit Sub
                 Else
-                    If CDbl(txtBonus.Text) <= 0 Then
+                    If Math.Round(CDbl(txtBonus.Text)) <= 0 Then
                         ErrMsg4.InnerHtml = "Must be greater than 0."
                         Exit Sub
                     Else
@@ -341,7 +347,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
                     ErrMsg2.InnerHtml = "Must be greater than 0 less than 100."
                     Exit Sub
                 Else
-                    If CDbl(txtPercent.Text) <= 0 Or CDbl(txtPercent.Text) > 100 Then
+                    If Math.Round(CDbl(txtPercent.Text)) <= 0 Or CDbl(txtPercent.Text) > 100 Then
                         ErrMsg2.InnerHtml = "Must be greater than 0 less than 100."
                         Exit Sub
                     Else
@@ -354,7 +360,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
                     ErrMsg3.InnerHtml = "Must be greater than 0."
                     Exit Sub
                 Else
-                    If CDbl(txtAmount.Text) <= 0 Then
+                    If Math.Round(CDbl(txtAmount.Text)) <= 0 Then
                         ErrMsg3.InnerHtml = "Must be greater than 0."
                         Exit Sub
                     Else
@@ -367,7 +373,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
                     ErrMsg4.InnerHtml = "Must be greater than 0."
                     Exit Sub
                 Else
-                    If CDbl(txtBonus.Text) <= 0 Then
+                    If Math.Round(CDbl(txtBonus.Text)) <= 0 Then
                         ErrMsg4.InnerHtml = "Must be greater than 0."
                         Exit Sub
                     Else
