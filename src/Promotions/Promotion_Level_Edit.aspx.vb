@@ -166,12 +166,12 @@ Partial Public Class Promotions_Promotion_Level_Edit
             Dim i As Integer = 0
             Dim getClsLanguage As New List(Of pRoMiSeLanguage.Language_Data)
             Dim sFileName As String = "Language02.xml"
-            Dim pngArtWorkFolder As String = Request.PhysicalApplicationPath
-            pngArtWorkFolder += "\Resources\"
-            pngArtWorkFolder += sFileName
-            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10001, 999, -1, Session("LangID"), pngArtWorkFolder)
+            Dim LangFilePath As String = Request.PhysicalApplicationPath
+            LangFilePath += "\Resources\"
+            LangFilePath += sFileName
+            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10001, 999, -1, Session("LangID"), LangFilePath)
             Me.lb99.Text = getClsLanguage(0).Lang
-            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10006, 1, -1, Session("LangID"), pngArtWorkFolder)
+            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10006, 1, -1, Session("LangID"), LangFilePath)
             For z = 0 To getClsLanguage.Count - 1
                 ' Text index z goes to the control named "lb" & z. When no such label exists, Hdr
                 ' is Nothing, and the inner Catch skips that entry.
@@ -183,13 +183,13 @@ Partial Public Class Promotions_Promotion_Level_Edit
                 Catch ex As Exception
                 End Try
             Next
-            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10006, 2, -1, Session("LangID"), pngArtWorkFolder)
+            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10006, 2, -1, Session("LangID"), LangFilePath)
             ' Entries 2 to 4 of group 2 are read by position. A shorter list ends SetLanguage
             ' through the outer Catch.
             Me.RdoType4.Text = getClsLanguage(2).Lang.ToString
             Me.cbDiscountcoupon.Text = getClsLanguage(3).Lang.ToString
             Me.RdoType3.Text = getClsLanguage(4).Lang.ToString
-            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(1, 1, -1, Session("LangID"), pngArtWorkFolder)
+            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(1, 1, -1, Session("LangID"), LangFilePath)
             For z = 0 To getClsLanguage.Count - 1
                 Try
                     Me.RdoApplied.Items(z).Text = getClsLanguage(z).Lang.ToString
@@ -200,7 +200,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
                 End Try
             Next
 
-            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(3, 1, -1, Session("LangID"), pngArtWorkFolder)
+            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(3, 1, -1, Session("LangID"), LangFilePath)
             ' Index 1 feeds both lb8 and lbb1, and index 2 feeds both lb9 and lbb3, so each pair
             ' always shows the same text.
             Me.lb8.Text = getClsLanguage(1).Lang.ToString
@@ -209,7 +209,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
             Me.lbb1.Text = getClsLanguage(1).Lang.ToString
             Me.lbb3.Text = getClsLanguage(2).Lang.ToString
 
-            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(2, 1, -1, Session("LangID"), pngArtWorkFolder)
+            getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(2, 1, -1, Session("LangID"), LangFilePath)
             Me.btAddPromo.Text = getClsLanguage(0).Lang
             Me.btCanclePromo.Text = getClsLanguage(1).Lang
             Me.btUpdatePromo.Text = getClsLanguage(2).Lang
