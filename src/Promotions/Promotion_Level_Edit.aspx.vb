@@ -20,7 +20,6 @@ Partial Public Class Promotions_Promotion_Level_Edit
     ''' <summary>
     ''' z is shared by both loops in SetLanguage.
     ''' </summary>
-    Dim i As Integer
     Dim z As Integer
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -163,8 +162,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
     Sub SetLanguage()
         Try
             Dim Hdr As Label
-            Dim i As Integer = 0
-            Dim getClsLanguage As New List(Of pRoMiSeLanguage.Language_Data)
+            Dim getClsLanguage As List(Of pRoMiSeLanguage.Language_Data)
             Dim sFileName As String = "Language02.xml"
             Dim LangFilePath As String = Request.PhysicalApplicationPath
             LangFilePath += "\Resources\"
@@ -177,25 +175,21 @@ Partial Public Class Promotions_Promotion_Level_Edit
                 ' is Nothing, and the inner Catch skips that entry.
                 Hdr = CType(Me.Promotionsub.FindControl("lb" & z), Label)
                 Try
-                    Dim TextDef As String = ""
-                    TextDef = getClsLanguage(z).Lang.ToString
-                    Hdr.Text = "" & TextDef
+                    Hdr.Text = getClsLanguage(z).Lang
                 Catch ex As Exception
                 End Try
             Next
             getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(10006, 2, -1, Session("LangID"), LangFilePath)
             ' Entries 2 to 4 of group 2 are read by position. A shorter list ends SetLanguage
             ' through the outer Catch.
-            Me.RdoType4.Text = getClsLanguage(2).Lang.ToString
-            Me.cbDiscountcoupon.Text = getClsLanguage(3).Lang.ToString
-            Me.RdoType3.Text = getClsLanguage(4).Lang.ToString
+            Me.RdoType4.Text = getClsLanguage(2).Lang
+            Me.cbDiscountcoupon.Text = getClsLanguage(3).Lang
+            Me.RdoType3.Text = getClsLanguage(4).Lang
             getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(1, 1, -1, Session("LangID"), LangFilePath)
             For z = 0 To getClsLanguage.Count - 1
                 Try
-                    Me.RdoApplied.Items(z).Text = getClsLanguage(z).Lang.ToString
-                    Me.RdoApplied.Items(z).Text = getClsLanguage(z).Lang.ToString
-                    Me.RdoActivated.Items(z).Text = getClsLanguage(z).Lang.ToString
-                    Me.RdoActivated.Items(z).Text = getClsLanguage(z).Lang.ToString
+                    Me.RdoApplied.Items(z).Text = getClsLanguage(z).Lang
+                    Me.RdoActivated.Items(z).Text = getClsLanguage(z).Lang
                 Catch ex As Exception
                 End Try
             Next
@@ -203,11 +197,11 @@ Partial Public Class Promotions_Promotion_Level_Edit
             getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(3, 1, -1, Session("LangID"), LangFilePath)
             ' Index 1 feeds both lb8 and lbb1, and index 2 feeds both lb9 and lbb3, so each pair
             ' always shows the same text.
-            Me.lb8.Text = getClsLanguage(1).Lang.ToString
-            Me.lb9.Text = getClsLanguage(2).Lang.ToString
-            Me.lbb0.Text = getClsLanguage(0).Lang.ToString
-            Me.lbb1.Text = getClsLanguage(1).Lang.ToString
-            Me.lbb3.Text = getClsLanguage(2).Lang.ToString
+            Me.lb8.Text = getClsLanguage(1).Lang
+            Me.lb9.Text = getClsLanguage(2).Lang
+            Me.lbb0.Text = getClsLanguage(0).Lang
+            Me.lbb1.Text = getClsLanguage(1).Lang
+            Me.lbb3.Text = getClsLanguage(2).Lang
 
             getClsLanguage = pRoMiSeLanguage.pRoMiSeLanguage.ListLangInfo(2, 1, -1, Session("LangID"), LangFilePath)
             Me.btAddPromo.Text = getClsLanguage(0).Lang
