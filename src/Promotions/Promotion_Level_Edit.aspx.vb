@@ -34,7 +34,6 @@ Partial Public Class Promotions_Promotion_Level_Edit
             Dim Lang As String
             Dim str As String = ""
             Dim CommandName As String
-            Dim BackURL As String
             dt = getProp.PropertyInfo(1, objCnn)
             ' The language switch is stored only when numeric. Everything below reads
             ' Session("LangID").
@@ -46,15 +45,13 @@ Partial Public Class Promotions_Promotion_Level_Edit
             dt2 = getProp.GetLangData(999, 2, -1, Request)
             Lang = Util.GetCultureByLangID(Session("LangID"), objCnn)
             CommandName = Path.GetFileName(Request.ServerVariables("SCRIPT_NAME"))
-            BackURL = ""
-            str = ""
-            Dim BackURL1 As String = "?PriceGroupID=" & Request.QueryString("PriceGroupID") & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn") & "&SubPriceGroupID=" & Request.QueryString("SubPriceGroupID")
+            Dim BackURL As String = "?PriceGroupID=" & Request.QueryString("PriceGroupID") & "&NPromotionBaseOn=" & Request.QueryString("NPromotionBaseOn") & "&SubPriceGroupID=" & Request.QueryString("SubPriceGroupID")
             ' The level id is carried into the language links only when numeric, so switching
             ' language stays on the same level in edit mode.
             If IsNumeric(Request.QueryString("PromotionLevelID")) Then
-                BackURL1 = BackURL1 & "&PromotionLevelID=" & Request.QueryString("PromotionLevelID")
+                BackURL = BackURL & "&PromotionLevelID=" & Request.QueryString("PromotionLevelID")
             End If
-            dt1 = getProp.GetLang(str, objL, CommandName & BackURL1, 0, 1, -1, Request, objCnn)
+            dt1 = getProp.GetLang(str, objL, CommandName & BackURL, 0, 1, -1, Request, objCnn)
             Dim sFileName As String = "lang" & Session("LangID").ToString()
             Me.LangList.Text = str
             ' Must run before the NPromotionBaseOn check below, which copies lb8 or lb9 after this
@@ -91,8 +88,8 @@ Partial Public Class Promotions_Promotion_Level_Edit
 
                 Me.btAddPromo.Visible = False
                 Me.btUpdatePromo.Visible = True
-                Dim PromotionLevels As New DataTable
-                Dim Promotionlevel As New DataTable
+                Dim PromotionLevels As DataTable
+                Dim Promotionlevel As DataTable
                 ' Rows(0) is read from both tables without a row-count check, so an id with no
                 ' matching row ends the request with an exception.
                 PromotionLevels = ClsPromotions.ClsPromotion.GetPromotionPriceGroupForEdit(objCnn, objDB, CInt(Request.QueryString("SubPriceGroupID")))
@@ -407,7 +404,7 @@ Partial Public Class Promotions_Promotion_Level_Edit
     End Sub
 
     Sub GetCoupon()
-        Dim dt As New DataTable
+        Dim dt As DataTable
         Dim VHNo As String = ""
         dt = ClsPromotions.ClsPromotion.GetVoucherCouponLastReciept(objCnn, objDB, 4, 2, VHNo)
 
