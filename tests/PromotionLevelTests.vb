@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' The jobs of the promotion level pages, run against the site that start.sh serves.
+''' What the promotion level pages do, run against the site that start.sh serves.
 ''' </summary>
 Public Class PromotionLevelTests
     Private Const EditLevel1 As String = Site.AddForm & "&SubPriceGroupID=2&PromotionLevelID=1"
